@@ -14,7 +14,7 @@ Module Program
     Dim composedTable As New List(Of String)
 
     'Tabela podstawowa 
-    Dim startTable As New List(Of String) From {"A", "B", "C", "D", "E", "F", "G", "H", "I", "K", "L", "M", "N", "O", "P", "Q", "R", "S", "T", "W", "U", "V", "X", "Y", "Z"}
+    Dim startTable As New List(Of String) From {"A", "B", "C", "D", "E", "F", "G", "H", "I", "K", "L", "M", "N", "O", "P", "Q", "R", "S", "T", "U", "V", "W", "X", "Y", "Z"}
 
     Sub Main(args As String())
 
@@ -217,7 +217,7 @@ Module Program
         'Tabela wyjściowa
         Dim generatedTable As New List(Of String)
         'Dodanie tabeli z domyślnymi wartościami
-        generatedTable = startTable
+        generatedTable.AddRange(startTable)
         'Dla każdego elementu klucza (i) odwróconego
         For i = key.Length - 1 To 0 Step -1
             'Dla każdego elementu Tabeli 
