@@ -174,9 +174,10 @@ Module Program
                                 End Select
                             End If
                         Else
-                            ' An odd-length text gets a final X. The For bound was fixed before
-                            ' the insert, so the loop ends right after it.
-                            newText = newText.Insert(i + 1, "X")
+                            ' An odd-length text gets a final X, or Y after an X as for a doubled
+                            ' X. The For bound was fixed before the insert, so the loop ends right
+                            ' after it.
+                            newText = newText.Insert(i + 1, If(newText(i) = "X"c, "Y", "X"))
                         End If
                     End If
 
