@@ -11,7 +11,7 @@ Module Program
     Dim textAfterDecription As String
 
     'Tabela tworzona według algorytmu klucza
-    Dim composedTable As New List(Of String)
+    Friend composedTable As New List(Of String)
 
     'Tabela podstawowa 
     Dim startTable As New List(Of String) From {"A", "B", "C", "D", "E", "F", "G", "H", "I", "K", "L", "M", "N", "O", "P", "Q", "R", "S", "T", "U", "V", "W", "X", "Y", "Z"}
@@ -127,7 +127,7 @@ Module Program
     ''' </summary>
     ''' <param name="text">Tekst do sformatowania</param>
     ''' <returns>Sformatowany tekst</returns>
-    Private Function formatText(text As String, isKey As Boolean) As String
+    Friend Function formatText(text As String, isKey As Boolean) As String
         'Zamiana na duże litery 
         Dim newText As String = text.Trim.ToUpper()
         'Zamiana Znaków Diakrytycznych
@@ -194,7 +194,7 @@ Module Program
     ''' </summary>
     ''' <param name="key">klucz do sformatowania</param>
     ''' <returns>Sformatowany klucz</returns>
-    Private Function formatKey(key As String) As String
+    Friend Function formatKey(key As String) As String
         'nowy tekst
         Dim newKey As String = ""
         'Dla każdego i-tego elementu
@@ -214,7 +214,7 @@ Module Program
     ''' </summary>
     ''' <param name="key">Klucz według którego ma być stworzona tablica</param>
     ''' <returns>Lista przedstawiająca tabelę algorytmu</returns>
-    Private Function generatePlayFairTable(key As String) As List(Of String)
+    Friend Function generatePlayFairTable(key As String) As List(Of String)
         'Tabela wyjściowa
         Dim generatedTable As New List(Of String)
         'Dodanie tabeli z domyślnymi wartościami
@@ -273,7 +273,7 @@ Module Program
     ''' <param name="encryptTable">Tabela szyfrująca</param>
     ''' <param name="crypt">Co należy zrobić, True aby zaszyfrować, False aby odszyfrować</param>
     ''' <returns>Zaszyfrowany lub odszyfrowany tekst</returns>
-    Private Function encryptText(text As String, encryptTable As List(Of String), crypt As Boolean) As String
+    Friend Function encryptText(text As String, encryptTable As List(Of String), crypt As Boolean) As String
 
         Dim encryptString As String = ""
 
