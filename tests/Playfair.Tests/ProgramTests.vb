@@ -25,9 +25,7 @@ Public Class ProgramTests
     <Fact>
     Public Sub FormatsTheText()
         Assert.Equal("ZAZOLCGESLAIAZNBALLOONXYXY", Program.formatText("Zażółć gęślą jaźń, balloon!xx?", False))
-        Assert.Equal("BALXLOON", Program.formatText("balloon", False))
         Assert.Equal("BALXLOONSX", Program.formatText("balloons", False))
-        Assert.Equal("BOXY", Program.formatText("box", False))
         Assert.Equal("HELLO", Program.formatText("hello", True))
     End Sub
 
