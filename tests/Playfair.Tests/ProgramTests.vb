@@ -36,7 +36,7 @@ Public Class ProgramTests
         Assert.Equal("MONARCHYBDEFGIKLPQSTUVWXZ", String.Concat(Program.generatePlayFairTable("MONARCHY")))
     End Sub
 
-    ' In the MONARCHY table AR share a row, LU a column, HI neither; each shift wraps.
+    ' In the MONARCHY table AR share a row and LU a column, both shifts wrapping; HI share neither.
     <Fact>
     Public Sub AppliesThePairRulesBothWays()
         Program.composedTable = Program.generatePlayFairTable("MONARCHY")
