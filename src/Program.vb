@@ -136,7 +136,7 @@ Module Program
         newText = newText.Replace("!", "")
         newText = newText.Replace("?", "")
         ' These replacements run after ToUpper, so only the uppercase Polish forms need mapping.
-        ' Characters other than the ones removed here are kept.
+        ' Any other character that the table does not hold is dropped after them.
         newText = newText.Replace("Ą", "A")
         newText = newText.Replace("Ę", "E")
         newText = newText.Replace("Ó", "O")
@@ -147,6 +147,7 @@ Module Program
         newText = newText.Replace("Ć", "C")
         newText = newText.Replace("Ń", "N")
         newText = newText.Replace("J", "I")
+        newText = String.Concat(newText.Where(Function(c) startTable.Contains(c)))
 
         ' Padding runs only for the message, never for the key. The Do loop restarts the scan
         ' after every insertion, so pairs are re-counted from the start. Example: "BALLOON" splits

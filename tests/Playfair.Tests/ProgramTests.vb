@@ -26,6 +26,7 @@ Public Class ProgramTests
     Public Sub FormatsTheText()
         Assert.Equal("ZAZOLCGESLAIAZNBALLOONXYXY", Program.formatText("Zażółć gęślą jaźń, balloon!xx?", False))
         Assert.Equal("BALXLOONSX", Program.formatText("balloons", False))
+        Assert.Equal("GOLD", Program.formatText("Gold." & vbTab & "24" & ChrW(0), False))
         Assert.Equal("HELLO", Program.formatText("hello", True))
     End Sub
 
