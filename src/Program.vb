@@ -108,7 +108,7 @@ Module Program
                         buffer.Remove(buffer.Length - 1, 1)
                         ' Backspace, space, backspace overwrites the last echoed character and
                         ' leaves the cursor in its place.
-                        Console.Write(ChrW(&H8) + " " + ChrW(&H8))
+                        Console.Write(vbBack + " " + vbBack)
                     End If
                 Case ConsoleKey.Enter
                     Console.WriteLine()
