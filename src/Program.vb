@@ -33,8 +33,7 @@ Module Program
         Loop
 
 
-        ' The loop above only accepts "1" or "2", so this conversion cannot fail.
-        If CDbl(decision) = 1 Then
+        If decision = "1" Then
 
             'Wczytywanie tekstu i formatowanie
             Console.Write("Wprowadź tekst do ukrycia: ")
