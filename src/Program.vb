@@ -338,14 +338,14 @@ Module Program
     ''' <param name="firstLetter">Tablica indeksów pierwszego elementu</param>
     ''' <param name="secoundLetter">Tablica indeksów drugiego elementu</param>
     ''' <param name="keyArray">Macierz klucza</param>
-    ''' <param name="left">True w prawo, False w lewo</param>
+    ''' <param name="right">True w prawo, False w lewo</param>
     ''' <returns>Zaszyfrowane lub odszyfrowane słowo</returns>
-    Private Function sameRow(firstLetter() As Integer, secoundLetter() As Integer, keyArray(,) As String, left As Boolean) As String
+    Private Function sameRow(firstLetter() As Integer, secoundLetter() As Integer, keyArray(,) As String, right As Boolean) As String
         Dim encryptString As String = ""
         Dim row As Integer = firstLetter(1)
         ' When True, each letter moves one column right, wrapping 4 to 0, which is used for
         ' encryption. When False, it moves left, wrapping 0 to 4, which is used for decryption.
-        If left Then
+        If right Then
             If (firstLetter(0) + 1) > 4 Then
                 encryptString += keyArray(row, 0)
             Else
